@@ -233,7 +233,7 @@ Public Class TeltaNix
                             Else
                                 arrAttr3(0) = arrAttr3(0) & "/"
                             End If
-                            DtBillDetail.Rows(indexval + 1)("Size3") = MRP1
+                            DtBillDetail.Rows(indexval + 1)("Size3") = arrAttr3(0) & MRP1
                         End If
                     ElseIf AttributeValue = "44" Or AttributeValue = "34" Or AttributeValue = "90" Or AttributeValue = "XL" Then
                         Attr1 = IIf(DtBillDetail.Rows(indexval)("Size4") Is DBNull.Value, 0, DtBillDetail.Rows(indexval)("Size4"))
