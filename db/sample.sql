@@ -13,9 +13,10 @@ INSERT INTO products (product_code, product_name) VALUES
 INSERT INTO internal_purchase_headers (id, store_code, txn_date, series, number, remarks, transaction_validity) VALUES
     (1, 1, '2026-07-15', 'IP', 1, 'Stock from central warehouse', 0),
     (2, 1, '2026-07-16', 'IP', 2, 'Cancelled transfer', 1),
-    (3, 2, '2026-07-16', 'IP', 1, '', 1),
+    (3, 2, '2026-07-16', 'IP', 1, '', 0),
     (4, 3, '2026-07-17', 'IP', 1, '', 0),
-    (5, 9, '2026-07-17', 'IP', 1, '', 0);
+    (5, 9, '2026-07-17', 'IP', 1, '', 0),
+    (6, 2, '2026-07-18', 'IP', 2, 'Damaged in transit', 1);
 
 INSERT INTO internal_purchase_lines (header_id, line_no, product_code, style, size_code, quantity, mrp) VALUES
     (1, 1, 101, 'SH-100', '40', 2, 499),
@@ -33,7 +34,8 @@ INSERT INTO internal_purchase_lines (header_id, line_no, product_code, style, si
     (2, 1, 101, 'SH-100', '40', 1, 499),
     (3, 1, 102, 'DN-200', '42', 1, 599),
     (4, 1, 103, 'PL-300', '44', 2, 399),
-    (5, 1, 101, 'SH-100', '30', 1, 449);
+    (5, 1, 101, 'SH-100', '30', 1, 449),
+    (6, 1, 102, 'DN-200', '32', 1, 499);
 
 -- Option 118 turns the watermark on and option 119 holds its text.
 INSERT INTO options (first_key, option_id, store_code, option_value) VALUES

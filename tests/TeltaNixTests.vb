@@ -39,6 +39,14 @@ Public Class TeltaNixTests
         Assert.Equal(Of Object)({"Denim Jeans", "DN-200"}, {Rows(2)("ProductName"), Rows(2)("Style")})
         Assert.Equal({"Size1", "Size2", "Size3", "Size4", "Size5", "Size6"},
                      {Report.cellAttr1, Report.cellAttr2, Report.cellAttr3, Report.cellAttr4, Report.cellAttr5, Report.cellAttr6}.Select(Function(c) c.DataBindings.Single().DataMember))
+        ' Store 1 is an owned outlet with a pincode: its brand and address replace the picture.
+        Assert.False(Report.XrPictureBox2.Visible)
+        Assert.Equal("Fennoren Fashion", Report.CellStoreBrand.Text)
+        Assert.Equal("12 Market Road," & vbCrLf, Report.CellAddress2.Text)
+        Assert.Equal("Kochi - 682001", Report.CellAddress3.Text)
+        ' TransactionValidity 0: no watermark and no red, although store 1 sets options 118 and 119.
+        Assert.Equal("", Report.Watermark.Text)
+        Assert.NotEqual(Color.Red, Report.ForeColor)
     End Sub
 
     <Fact>
@@ -53,13 +61,7 @@ Public Class TeltaNixTests
         Assert.Equal(Of Object)({"1/0", "399/0", "3", "299"}, {Rows(4)("Size4"), Rows(5)("Size4"), Rows(4)("Size6"), Rows(5)("Size6")})
         ' M shares no slot: 1 and 2 sum to a plain number. F belongs to no group and goes to Size1.
         Assert.Equal(Of Object)({"3", "549", "1", "199"}, {Rows(6)("Size2"), Rows(7)("Size2"), Rows(8)("Size1"), Rows(9)("Size1")})
-    End Sub
-
-    <Fact>
-    Public Sub TotalsEachPairOnItsQuantityAndPriceRows()
-        Dim Rows = Lines(Print("2026-07-15", "IP", 1, 1))
-
-        ' 2 at 499, 1 at 449 and 3 at 499.
+        ' The pair's totals of 2 at 499, 1 at 449 and 3 at 499 stand on its quantity and price rows.
         Assert.Equal(6D, Rows(0)("TotalQuantity"))
         Assert.Equal(DBNull.Value, Rows(0)("TotalAmount"))
         Assert.Equal(DBNull.Value, Rows(1)("TotalQuantity"))
@@ -68,12 +70,7 @@ Public Class TeltaNixTests
 
     <Fact>
     Public Sub PrintsStoreBrandAndAddressOnlyForOwnedOutlets()
-        Dim WithPincode = Print("2026-07-15", "IP", 1, 1)
-        Assert.False(WithPincode.XrPictureBox2.Visible)
-        Assert.Equal("Fennoren Fashion", WithPincode.CellStoreBrand.Text)
-        Assert.Equal("12 Market Road," & vbCrLf, WithPincode.CellAddress2.Text)
-        Assert.Equal("Kochi - 682001", WithPincode.CellAddress3.Text)
-
+        ' Store 2 is an owned outlet without a pincode; store 1, with one, is in the receipt test.
         Dim WithoutPincode = Print("2026-07-16", "IP", 1, 2)
         Assert.Equal("Fennoren Kids", WithoutPincode.CellStoreBrand.Text)
         Assert.Equal("Thrissur." & vbCrLf, WithoutPincode.CellAddress3.Text)
@@ -96,14 +93,9 @@ Public Class TeltaNixTests
         Assert.Equal(Color.Red, Cancelled.ForeColor)
 
         ' TransactionValidity 1 at store 2, which sets no options: red, without a watermark.
-        Dim NoOptions = Print("2026-07-16", "IP", 1, 2)
+        Dim NoOptions = Print("2026-07-18", "IP", 2, 2)
         Assert.Equal("", NoOptions.Watermark.Text)
         Assert.Equal(Color.Red, NoOptions.ForeColor)
-
-        ' TransactionValidity 0 at store 1: neither, whatever the options say.
-        Dim Valid = Print("2026-07-15", "IP", 1, 1)
-        Assert.Equal("", Valid.Watermark.Text)
-        Assert.NotEqual(Color.Red, Valid.ForeColor)
     End Sub
 
     <Fact>
