@@ -117,7 +117,7 @@ Public Class TeltaNix
             Dim arrAttr() As String
             Dim KAttr1, KAttr3 As String
             Dim DtBillDetail As New DataTable
-            Dim drBilldetail, drBillfreeQty As DataRow
+            Dim drBilldetail, drBillPrice As DataRow
             Dim Quantity As Integer
             Dim MRP1 As Double
             Dim AttributeValue As String
@@ -339,7 +339,7 @@ Public Class TeltaNix
                 Else
                     'Order Qty
                     drBilldetail = DtBillDetail.NewRow
-                    drBillfreeQty = DtBillDetail.NewRow
+                    drBillPrice = DtBillDetail.NewRow
                     drBilldetail("SlNo") = i.ToString & "."
                     drBilldetail("ProductCode") = row("ProductCode")
                     drBilldetail("ProductName") = row("ProductName")
@@ -351,61 +351,61 @@ Public Class TeltaNix
                             ' This code takes the left slot. The right slot starts at 0 so the
                             ' cell always has the "a/b" shape.
                             drBilldetail("Size2") = Quantity & "/0"
-                            drBillfreeQty("Size2") = MRP1 & "/0"
+                            drBillPrice("Size2") = MRP1 & "/0"
                         ElseIf AttributeValue = "110" Or AttributeValue = "30" Then
                             drBilldetail("Size2") = "0/" & Quantity
-                            drBillfreeQty("Size2") = "0/" & MRP1
+                            drBillPrice("Size2") = "0/" & MRP1
                         Else
                             drBilldetail("Size2") = Quantity
-                            drBillfreeQty("Size2") = MRP1
+                            drBillPrice("Size2") = MRP1
                         End If
                     ElseIf AttributeValue = "42" Or AttributeValue = "32" Or AttributeValue = "85" Or AttributeValue = "L" Then
                         If AttributeValue = "42" Or AttributeValue = "85" Then
                             drBilldetail("Size3") = Quantity & "/0"
-                            drBillfreeQty("Size3") = MRP1 & "/0"
+                            drBillPrice("Size3") = MRP1 & "/0"
                         ElseIf AttributeValue = "32" Or AttributeValue = "L" Then
                             drBilldetail("Size3") = "0/" & Quantity
-                            drBillfreeQty("Size3") = "0/" & MRP1
+                            drBillPrice("Size3") = "0/" & MRP1
                         End If
                     ElseIf AttributeValue = "44" Or AttributeValue = "34" Or AttributeValue = "90" Or AttributeValue = "XL" Then
                         If AttributeValue = "44" Or AttributeValue = "90" Then
                             drBilldetail("Size4") = Quantity & "/0"
-                            drBillfreeQty("Size4") = MRP1 & "/0"
+                            drBillPrice("Size4") = MRP1 & "/0"
                         Else
                             drBilldetail("Size4") = "0/" & Quantity
-                            drBillfreeQty("Size4") = "0/" & MRP1
+                            drBillPrice("Size4") = "0/" & MRP1
                         End If
                     ElseIf AttributeValue = "46" Or AttributeValue = "36" Or AttributeValue = "95" Or AttributeValue = "XXL" Then
                         If AttributeValue = "46" Or AttributeValue = "95" Then
                             drBilldetail("Size5") = Quantity & "/0"
-                            drBillfreeQty("Size5") = MRP1 & "/0"
+                            drBillPrice("Size5") = MRP1 & "/0"
                         Else
                             drBilldetail("Size5") = "0/" & Quantity
-                            drBillfreeQty("Size5") = "0/" & MRP1
+                            drBillPrice("Size5") = "0/" & MRP1
                         End If
                     ElseIf AttributeValue = "38" Or AttributeValue = "100" Then
                         ' Lowercase "size6" and "size1" still resolve, because DataRow column
                         ' lookup falls back to a case-insensitive match.
                         drBilldetail("size6") = Quantity
-                        drBillfreeQty("Size6") = MRP1
+                        drBillPrice("Size6") = MRP1
                     Else
                         If AttributeValue = "75" Or AttributeValue = "39" Then
                             drBilldetail("size1") = Quantity & "/0"
-                            drBillfreeQty("Size1") = MRP1 & "/0"
+                            drBillPrice("Size1") = MRP1 & "/0"
                         ElseIf AttributeValue = "105" Or AttributeValue = "28" Then
                             drBilldetail("size1") = "0/" & Quantity
-                            drBillfreeQty("Size1") = "0/" & MRP1
+                            drBillPrice("Size1") = "0/" & MRP1
                         Else
                             drBilldetail("size1") = Quantity
-                            drBillfreeQty("Size1") = MRP1
+                            drBillPrice("Size1") = MRP1
                         End If
                     End If
 
                     ' The line total is stored on the price row, matching the update branch.
                     drBilldetail("TotalQuantity") = Quantity
-                    drBillfreeQty("TotalAmount") = Format((MRP1 * Quantity), StrFormat)
+                    drBillPrice("TotalAmount") = Format((MRP1 * Quantity), StrFormat)
                     DtBillDetail.Rows.Add(drBilldetail)
-                    DtBillDetail.Rows.Add(drBillfreeQty)
+                    DtBillDetail.Rows.Add(drBillPrice)
                     ' SlNo counts product and style pairs, not source lines, so it only advances
                     ' when a new pair is added.
                     i = i + 1
