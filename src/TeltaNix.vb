@@ -49,7 +49,7 @@ Public Class TeltaNix
         Dim Status As String = "1"
         '----------Temporary Variable End --------------------
 
-        Dim GoodsReturnReceipt As New RIPDetailPrint4MirevioNew
+        Dim PurchaseReceipt As New RIPDetailPrint4MirevioNew
         sbReceipt = New StringBuilder()
 
         Try
@@ -102,11 +102,11 @@ Public Class TeltaNix
             ReceiptHeader = xmlDocHeader.DocumentElement.SelectSingleNode("//BillInfo/BillHeader")
             ' The bill number prints as series and number joined by "/", taken from the BillHeader
             ' attributes.
-            GoodsReturnReceipt.lblBillNumber.Text = ReceiptHeader.Attributes("GRNSeries").Value & "/" & ReceiptHeader.Attributes("GRNNumber").Value
-            GoodsReturnReceipt.lblBillDate.Text = ReceiptHeader.Attributes("GRNDate").Value
-            GoodsReturnReceipt.cellTotalAmount.Text = ReceiptHeader.Attributes("MRPValue").Value
-            GoodsReturnReceipt.cellTotalQty.Text = ReceiptHeader.Attributes("TotalQuantity").Value
-            GoodsReturnReceipt.XrAdditionalInfo.Text = ReceiptHeader.Attributes("Remarks").Value
+            PurchaseReceipt.lblBillNumber.Text = ReceiptHeader.Attributes("GRNSeries").Value & "/" & ReceiptHeader.Attributes("GRNNumber").Value
+            PurchaseReceipt.lblBillDate.Text = ReceiptHeader.Attributes("GRNDate").Value
+            PurchaseReceipt.cellTotalAmount.Text = ReceiptHeader.Attributes("MRPValue").Value
+            PurchaseReceipt.cellTotalQty.Text = ReceiptHeader.Attributes("TotalQuantity").Value
+            PurchaseReceipt.XrAdditionalInfo.Text = ReceiptHeader.Attributes("Remarks").Value
 
             'Procces Detail Info
 
@@ -428,15 +428,15 @@ Public Class TeltaNix
                     ' The store brand and address replace XrPictureBox2 only when OutletOwnership
                     ' is 1. Any other value leaves the report layout as designed.
                     If StoreDetails.Attributes("OutletOwnership").Value = 1 Then
-                        GoodsReturnReceipt.XrPictureBox2.Visible = False
-                        GoodsReturnReceipt.CellStoreBrand.Text = StoreDetails.Attributes("StoreBrandName").Value
-                        If StoreDetails.Attributes("Address2").Value <> "" Then GoodsReturnReceipt.CellAddress2.Text = StoreDetails.Attributes("Address2").Value & "," & vbCrLf
+                        PurchaseReceipt.XrPictureBox2.Visible = False
+                        PurchaseReceipt.CellStoreBrand.Text = StoreDetails.Attributes("StoreBrandName").Value
+                        If StoreDetails.Attributes("Address2").Value <> "" Then PurchaseReceipt.CellAddress2.Text = StoreDetails.Attributes("Address2").Value & "," & vbCrLf
                         If StoreDetails.Attributes("Address3").Value <> "" Then
                             ' With a pincode, Address3 prints as "Address3 - Pincode" with no line
                             ' break. Without one, it ends with "." and a line break.
-                            If StoreDetails.Attributes("Pincode").Value <> "" Then GoodsReturnReceipt.CellAddress3.Text = StoreDetails.Attributes("Address3").Value & " - " & StoreDetails.Attributes("Pincode").Value Else GoodsReturnReceipt.CellAddress3.Text = StoreDetails.Attributes("Address3").Value & "." & vbCrLf
+                            If StoreDetails.Attributes("Pincode").Value <> "" Then PurchaseReceipt.CellAddress3.Text = StoreDetails.Attributes("Address3").Value & " - " & StoreDetails.Attributes("Pincode").Value Else PurchaseReceipt.CellAddress3.Text = StoreDetails.Attributes("Address3").Value & "." & vbCrLf
                         Else
-                            GoodsReturnReceipt.CellAddress3.Text = ""
+                            PurchaseReceipt.CellAddress3.Text = ""
                         End If
                     End If
                 End If
@@ -451,20 +451,20 @@ Public Class TeltaNix
             Next
 
             'Assigned Field Name
-            GoodsReturnReceipt.DataSource = DtBillDetail
+            PurchaseReceipt.DataSource = DtBillDetail
             ' Each cell is bound to a column of DtBillDetail. Renaming a column here or in the
             ' table above must be done in both places.
-            GoodsReturnReceipt.cellSlNo.DataBindings.Add("Text", DtBillDetail, "SlNo")
-            GoodsReturnReceipt.cellProductName.DataBindings.Add("Text", DtBillDetail, "ProductName")
-            GoodsReturnReceipt.cellStyle.DataBindings.Add("Text", DtBillDetail, "Style")
-            GoodsReturnReceipt.cellAttr1.DataBindings.Add("Text", DtBillDetail, "Size1")
-            GoodsReturnReceipt.cellAttr2.DataBindings.Add("Text", DtBillDetail, "Size2")
-            GoodsReturnReceipt.cellAttr3.DataBindings.Add("Text", DtBillDetail, "Size3")
-            GoodsReturnReceipt.cellAttr4.DataBindings.Add("Text", DtBillDetail, "Size4")
-            GoodsReturnReceipt.cellAttr5.DataBindings.Add("Text", DtBillDetail, "Size5")
-            GoodsReturnReceipt.cellAttr6.DataBindings.Add("Text", DtBillDetail, "Size6")
-            GoodsReturnReceipt.cellQuantity.DataBindings.Add("Text", DtBillDetail, "TotalQuantity")
-            GoodsReturnReceipt.cellAmount.DataBindings.Add("Text", DtBillDetail, "TotalAmount")
+            PurchaseReceipt.cellSlNo.DataBindings.Add("Text", DtBillDetail, "SlNo")
+            PurchaseReceipt.cellProductName.DataBindings.Add("Text", DtBillDetail, "ProductName")
+            PurchaseReceipt.cellStyle.DataBindings.Add("Text", DtBillDetail, "Style")
+            PurchaseReceipt.cellAttr1.DataBindings.Add("Text", DtBillDetail, "Size1")
+            PurchaseReceipt.cellAttr2.DataBindings.Add("Text", DtBillDetail, "Size2")
+            PurchaseReceipt.cellAttr3.DataBindings.Add("Text", DtBillDetail, "Size3")
+            PurchaseReceipt.cellAttr4.DataBindings.Add("Text", DtBillDetail, "Size4")
+            PurchaseReceipt.cellAttr5.DataBindings.Add("Text", DtBillDetail, "Size5")
+            PurchaseReceipt.cellAttr6.DataBindings.Add("Text", DtBillDetail, "Size6")
+            PurchaseReceipt.cellQuantity.DataBindings.Add("Text", DtBillDetail, "TotalQuantity")
+            PurchaseReceipt.cellAmount.DataBindings.Add("Text", DtBillDetail, "TotalAmount")
 
             ' The watermark needs three things: TransactionValidity of 1, option 118 returning 1,
             ' and a non-empty value for option 119. That value is printed in upper case,
@@ -474,20 +474,20 @@ Public Class TeltaNix
                     Dim varWaterMark As Object
                     varWaterMark = Fennoren.Web.Help.Helper.GetOptionValue(1, 119, StoreCode, Con, Nothing)
                     If varWaterMark <> "" Then
-                        GoodsReturnReceipt.Watermark.Text = varWaterMark.ToString().ToUpper
-                        GoodsReturnReceipt.Watermark.TextDirection = DevExpress.XtraPrinting.Drawing.DirectionMode.ForwardDiagonal
-                        GoodsReturnReceipt.Watermark.ShowBehind = True
-                        GoodsReturnReceipt.Watermark.TextTransparency = 2
-                        GoodsReturnReceipt.Watermark.ForeColor = Color.Red
+                        PurchaseReceipt.Watermark.Text = varWaterMark.ToString().ToUpper
+                        PurchaseReceipt.Watermark.TextDirection = DevExpress.XtraPrinting.Drawing.DirectionMode.ForwardDiagonal
+                        PurchaseReceipt.Watermark.ShowBehind = True
+                        PurchaseReceipt.Watermark.TextTransparency = 2
+                        PurchaseReceipt.Watermark.ForeColor = Color.Red
                     End If
                 End If
             End If
             ' Red report text depends only on TransactionValidity, whatever the options say.
             If CDbl(ReceiptHeader.Attributes("TransactionValidity").Value) = 1 Then
-                GoodsReturnReceipt.ForeColor = Color.Red
+                PurchaseReceipt.ForeColor = Color.Red
             End If
 
-            Return GoodsReturnReceipt
+            Return PurchaseReceipt
 
         Catch ex As Exception
             Throw ex
